@@ -31,6 +31,7 @@ Partial Class FirmwareUpdateForm
 	Public cdbHelpPrint As System.Windows.Forms.PrintDialog
 	Public WithEvents combSrvrs As System.Windows.Forms.ComboBox
     Public WithEvents cmdLink As System.Windows.Forms.Button
+    Public WithEvents cmdFindSrvrs As System.Windows.Forms.Button
     Public WithEvents frmCtlrAddr As System.Windows.Forms.GroupBox
     Public WithEvents txtRev As System.Windows.Forms.TextBox
     Public WithEvents txtError As System.Windows.Forms.TextBox
@@ -51,6 +52,7 @@ Me.frm8065 = New System.Windows.Forms.GroupBox()
 Me.txtSvrResp = New System.Windows.Forms.TextBox()
 Me.combSrvrs = New System.Windows.Forms.ComboBox()
 Me.cmdLink = New System.Windows.Forms.Button()
+Me.cmdFindSrvrs = New System.Windows.Forms.Button()
 Me.txtResults = New System.Windows.Forms.TextBox()
 Me.cmdExit = New System.Windows.Forms.Button()
 Me.txtModel = New System.Windows.Forms.TextBox()
@@ -151,6 +153,21 @@ Me.cmdLink.Text = "Select and Create Link"
 Me.ToolTip1.SetToolTip(Me.cmdLink, "Creates VXI-11 link to selected server")
 Me.cmdLink.UseVisualStyleBackColor = False
 '
+'cmdFindSrvrs
+'
+Me.cmdFindSrvrs.BackColor = System.Drawing.SystemColors.Control
+Me.cmdFindSrvrs.Cursor = System.Windows.Forms.Cursors.Default
+Me.cmdFindSrvrs.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+Me.cmdFindSrvrs.ForeColor = System.Drawing.SystemColors.ControlText
+Me.cmdFindSrvrs.Location = New System.Drawing.Point(8, 16)
+Me.cmdFindSrvrs.Name = "cmdFindSrvrs"
+Me.cmdFindSrvrs.RightToLeft = System.Windows.Forms.RightToLeft.No
+Me.cmdFindSrvrs.Size = New System.Drawing.Size(81, 39)
+Me.cmdFindSrvrs.TabIndex = 9
+Me.cmdFindSrvrs.Text = "Find Servers"
+Me.ToolTip1.SetToolTip(Me.cmdFindSrvrs, "Finds the VXI-11 servers on the network")
+Me.cmdFindSrvrs.UseVisualStyleBackColor = False
+'
 'txtResults
 '
 Me.txtResults.AcceptsReturn = True
@@ -235,6 +252,7 @@ Me.cdbHelpOpen.FileName = "GPIBkybd2.htm"
 Me.frmCtlrAddr.BackColor = System.Drawing.SystemColors.ControlLight
 Me.frmCtlrAddr.Controls.Add(Me.combSrvrs)
 Me.frmCtlrAddr.Controls.Add(Me.cmdLink)
+Me.frmCtlrAddr.Controls.Add(Me.cmdFindSrvrs)
 Me.frmCtlrAddr.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 Me.frmCtlrAddr.ForeColor = System.Drawing.SystemColors.ControlText
 Me.frmCtlrAddr.Location = New System.Drawing.Point(16, 64)

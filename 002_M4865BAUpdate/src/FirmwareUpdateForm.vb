@@ -39,7 +39,7 @@ Friend Class FirmwareUpdateForm
         Application.Run(My.Forms.FirmwareUpdateForm)
     End Sub
 
-	Private Sub cmdFindSrvrs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub cmdFindSrvrs_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdFindSrvrs.Click
 
 		'Loads VXI-11 interface names into server list
 		'sets Server Name into server name box
