@@ -21,14 +21,24 @@ namespace My4865BConfig.Tests
             return port;
         }
 
-        // Starts the stand-in unit on a free port and returns the tool's address for it.
-        static string StartUnit( out Process unit )
+        // Runs the tool with the address of a fresh stand-in unit on a free port, then the arguments.
+        static int RunAgainstUnit( out string output, params string[] args )
         {
             int port = FreePort();
             string server = Path.Combine( AppDomain.CurrentDomain.BaseDirectory, "UnitWebServer.exe" );
-            unit = Process.Start( new ProcessStartInfo( "mono", server + " " + port ) { UseShellExecute = false, RedirectStandardOutput = true } );
-            unit.StandardOutput.ReadLine();
-            return "127.0.0.1:" + port;
+            Process unit = Process.Start( new ProcessStartInfo( "mono", server + " " + port ) { UseShellExecute = false, RedirectStandardOutput = true } );
+            try
+            {
+                unit.StandardOutput.ReadLine();
+                string[] withAddress = new string[ args.Length + 1 ];
+                withAddress[ 0 ] = "127.0.0.1:" + port;
+                args.CopyTo( withAddress, 1 );
+                return Run( out output, withAddress );
+            }
+            finally
+            {
+                unit.Kill();
+            }
         }
 
         static int Run( out string output, params string[] args )
@@ -50,39 +60,21 @@ namespace My4865BConfig.Tests
         [Fact]
         public void PostSendsTheSettingsThenDescribesAndRebootsTheUnit()
         {
-            Process unit;
-            string address = StartUnit( out unit );
-            try
-            {
-                string output;
-                Assert.Equal( 0, Run( out output, address, "POST", "--ip=10.0.0.2", "--name=a=b" ) );
-                Assert.Contains( "2 settings received, saved to flash", output );
-                Assert.Contains( "OK\nip=10.0.0.2\nname=a=b\n", output );
-                Assert.Contains( "Rebooting with 2 saved settings", output );
-            }
-            finally
-            {
-                unit.Kill();
-            }
+            string output;
+            Assert.Equal( 0, RunAgainstUnit( out output, "POST", "--ip=10.0.0.2", "--name=a=b" ) );
+            Assert.Contains( "2 settings received, saved to flash", output );
+            Assert.Contains( "OK\nip=10.0.0.2\nname=a=b\n", output );
+            Assert.Contains( "Rebooting with 2 saved settings", output );
         }
 
         [Fact]
         public void GetSendsTheSettingsAsQueryStrings()
         {
-            Process unit;
-            string address = StartUnit( out unit );
-            try
-            {
-                string output;
-                Assert.Equal( 0, Run( out output, address, "GET", "--ip=10.0.0.2", "--name=a=b" ) );
-                Assert.Contains( "/?ip=10.0.0.2&name=a=b&flash=flash\nOK\n2 settings received, saved to flash", output );
-                Assert.Contains( "/?DESC\nOK\nip=10.0.0.2\nname=a=b\n", output );
-                Assert.Contains( "/?REBOOT=1\nOK\nRebooting with 2 saved settings", output );
-            }
-            finally
-            {
-                unit.Kill();
-            }
+            string output;
+            Assert.Equal( 0, RunAgainstUnit( out output, "GET", "--ip=10.0.0.2", "--name=a=b" ) );
+            Assert.Contains( "/?ip=10.0.0.2&name=a=b&flash=flash\nOK\n2 settings received, saved to flash", output );
+            Assert.Contains( "/?DESC\nOK\nip=10.0.0.2\nname=a=b\n", output );
+            Assert.Contains( "/?REBOOT=1\nOK\nRebooting with 2 saved settings", output );
         }
 
         [Fact]
@@ -93,19 +85,9 @@ namespace My4865BConfig.Tests
             Assert.Contains( "Usage: _4865BConfig", output );
             Assert.Equal( 2, Run( out output, "127.0.0.1", "PUT", "--ip=10.0.0.2" ) );
             Assert.Contains( "should be GET or POST", output );
-
-            Process unit;
-            string address = StartUnit( out unit );
-            try
-            {
-                Assert.Equal( 0, Run( out output, address, "post", "ip=10.0.0.3", "--gpib", "--gpib=5" ) );
-                Assert.Contains( "OK\n1 settings received", output );
-                Assert.Contains( "OK\ngpib=5\n\n", output );
-            }
-            finally
-            {
-                unit.Kill();
-            }
+            Assert.Equal( 0, RunAgainstUnit( out output, "post", "ip=10.0.0.3", "--gpib", "--gpib=5" ) );
+            Assert.Contains( "OK\n1 settings received", output );
+            Assert.Contains( "OK\ngpib=5\n\n", output );
         }
 
         [Fact]
