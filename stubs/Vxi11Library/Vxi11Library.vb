@@ -6,6 +6,7 @@
 ' variable VXI11_UNIT_FILE names.
 Public Module Vxi11Library
 
+    Private unitAddress As String
     Private unitFields() As String
     Private unitMac As String
     Private openLink As Integer
@@ -38,6 +39,7 @@ Public Module Vxi11Library
     Public Function initConfig(ByVal server As String) As Integer
         Dim lines() As String = File.ReadAllLines(UnitFile())
         If Split(server, Chr(0))(0) <> lines(0) Then Return 3
+        unitAddress = lines(0)
         unitFields = Split(lines(1), ", ")
         unitMac = lines(2)
         openLink = 1
@@ -84,7 +86,7 @@ Public Module Vxi11Library
 
     Public Function commit_config() As Integer
         If openLink = 0 Then Return 6
-        File.WriteAllLines(UnitFile(), New String() {File.ReadAllLines(UnitFile())(0), Join(unitFields, ", "), unitMac})
+        File.WriteAllLines(UnitFile(), New String() {unitAddress, Join(unitFields, ", "), unitMac})
         Return 0
     End Function
 
