@@ -14,6 +14,7 @@ namespace My4865BConfig
         /// </summary>
         static void doPost( string strURL, string postData )
         {
+            WebResponse response = null;
             try 
             {
                 // Disable the Expect: 100 Continue behaviour for every HttpWebRequest instance.
@@ -53,7 +54,7 @@ namespace My4865BConfig
                 dataStream.Close();
 
                 // Get the response.
-                WebResponse response = request.GetResponse();
+                response = request.GetResponse();
                 // Display the status.
                 Console.WriteLine( ( (HttpWebResponse) response ).StatusDescription );
 
@@ -73,6 +74,10 @@ namespace My4865BConfig
                 response.Close();
             }
             catch( Exception e ){
+                // An error status comes as a WebException that holds the response; either
+                // response is closed here, which closes its stream too.
+                if ( response == null && e is WebException ) response = ( (WebException) e ).Response;
+                if ( response != null ) response.Close();
                 
                 // report the exception message and any inner exception message
                 string exc_msg = e.Message;
@@ -93,6 +98,7 @@ namespace My4865BConfig
         /// </summary>
         static void doGet( string strURL, string getData )
         {
+            WebResponse response = null;
             try 
             {
                 // Disable the Expect: 100 Continue behaviour for every HttpWebRequest instance.
@@ -117,7 +123,7 @@ namespace My4865BConfig
                 request.Proxy = null;
 
                 // Get the response.
-                WebResponse response = request.GetResponse();
+                response = request.GetResponse();
                 // Display the status.
                 Console.WriteLine( ( (HttpWebResponse) response ).StatusDescription );
 
@@ -137,6 +143,10 @@ namespace My4865BConfig
                 response.Close();
             }
             catch( Exception e ){
+                // An error status comes as a WebException that holds the response; either
+                // response is closed here, which closes its stream too.
+                if ( response == null && e is WebException ) response = ( (WebException) e ).Response;
+                if ( response != null ) response.Close();
 
                 // report the exception message and any inner exception message
                 string exc_msg = e.Message;

@@ -134,6 +134,10 @@ Friend Class FirmwareUpdateForm
         End If
 
         cmdReboot_Click(cmdReboot, New System.EventArgs()) 'system reboot
+        If ErrorCode <> 0 Then
+            txtResults.Text = txtResults.Text & NewLine & "Save or reboot failed, exiting update routine."
+            Exit Sub
+        End If
         txtResults.Text = txtResults.Text & NewLine & "Waiting for the unit to reboot"
         txtResults.Refresh()
         ' ShowDialog is modal, so this method does not continue until that form is closed.
@@ -176,6 +180,10 @@ Friend Class FirmwareUpdateForm
         End If
 
         cmdReboot_Click(cmdReboot, New System.EventArgs()) 'system reboot
+        If ErrorCode <> 0 Then
+            txtResults.Text = txtResults.Text & NewLine & "Save or reboot failed, exiting update routine."
+            Exit Sub
+        End If
         txtResults.Text = txtResults.Text & NewLine & "Waiting for the unit to reboot"
         txtResults.Refresh()
         ' Called a second time after WriteRevision so the rewritten revision, serial number and
@@ -281,7 +289,7 @@ Friend Class FirmwareUpdateForm
 		'destroys all links
 		Call disconnectEth488(0)
 
-		If combSrvrs.Text = "" Then 'this will take first available server
+		If combSrvrs.Text = "" And combSrvrs.Items.Count > 0 Then 'this will take first available server
 			combSrvrs.Text = CStr(combSrvrs.Items.Item(0))
 		End If
 		server = combSrvrs.Text 'this will take the text box value as a server IP address
@@ -329,7 +337,9 @@ Friend Class FirmwareUpdateForm
         End If
         ' Everything after the first Chr(0) is buffer padding.
         Quote = InStr(Instring, Chr(0))
-        Instring = Strings.Left(Instring, Quote - 1)
+        If Quote > 0 Then
+            Instring = Strings.Left(Instring, Quote - 1)
+        End If
         txtSvrResp.Text = Instring
         txtSvrResp.Refresh()
         OldIDN = Instring
@@ -481,8 +491,8 @@ Friend Class FirmwareUpdateForm
 		cmdReboot.Enabled = False
 		cmdExit.Enabled = True
 		combSrvrs.Text = ""
-        ' Relink and Timer2_Tick treat 0 as "no link", while cmdLink_Click and cmdExit_Click treat
-        ' -1 as "no link".
+        ' Relink and Timer2_Tick treat 0 or -1 as "no link", while cmdLink_Click and cmdExit_Click
+        ' treat -1 as "no link".
         udlink = 0
         budlink = 0
 
@@ -501,9 +511,10 @@ Friend Class FirmwareUpdateForm
         ' CInt rounds the start to a whole second, so the real wait runs from delaytime - 0.5 to
         ' delaytime + 0.5 seconds. For example, starting at 100.4 s with a 0.5 s delay, the loop
         ' ends at 100.5 s. The loop holds the UI thread, which is why the callers call Refresh
-        ' before each wait.
+        ' before each wait. DateAndTime.Timer starts again from 0 at midnight, so a wait that runs
+        ' past midnight ends there.
         T = CInt(DateAndTime.Timer)
-        Do Until DateAndTime.Timer >= T + delaytime
+        Do Until DateAndTime.Timer >= T + delaytime Or DateAndTime.Timer < T - 1
         Loop
 
     End Sub
@@ -573,12 +584,12 @@ Friend Class FirmwareUpdateForm
         If MsgSentFlg = 0 Then
             ' After a successful Relink only budlink is set, so the bus-status query branch is the
             ' one that normally runs.
-            If udlink <> 0 Then
+            If udlink > 0 Then
                 ErrorCode = device_lock(udlink, 1, 3000)
                 If ErrorCode = 0 Then
                     ErrorCode = device_unlock(udlink)
                 End If
-            ElseIf budlink <> 0 Then
+            ElseIf budlink > 0 Then
                 ErrorCode = queryBusStatus(budlink, 1, lockstatus)
             End If
         End If
@@ -716,6 +727,8 @@ Friend Class FirmwareUpdateForm
         Junkstr2 = ""
         txtResults.Text = "Updating revision and restoring saved variables"
         txtResults.Refresh()
+        ' UpdateState goes back to 3 only when every write and the read-back succeed.
+        UpdateState = 2
         Dim RevStr As String
 
         RevStr = "00.14"
@@ -766,8 +779,16 @@ Friend Class FirmwareUpdateForm
         'Reads back the ID String
         Instring = SPACE80S
         ErrorCode = idnReply(Instring)
+        If ErrorCode <> 0 Then
+            txtError.Text = "Read ID string error" & Str(ErrorCode)
+            txtError.Visible = True
+            Console.Beep()
+            Exit Sub
+        End If
         quote1 = InStr(Instring, Chr(0))
-        Instring = Strings.Left(Instring, quote1 - 1)
+        If quote1 > 0 Then
+            Instring = Strings.Left(Instring, quote1 - 1)
+        End If
         txtSvrResp.Text = Instring
         ' This string becomes the reference for the identity check after the final reboot.
         NewIDN = Instring
@@ -778,6 +799,7 @@ Friend Class FirmwareUpdateForm
         RevisionChangedFlag = 1
         temp1 = 2
         Call Tdelay(temp1)
+        UpdateState = 3
     End Sub
     Sub Relink()
 
@@ -790,11 +812,11 @@ Friend Class FirmwareUpdateForm
         txtError.Visible = False
         txtSvrResp.Text = ""
         buf = ""
-        If udlink <> 0 Then
+        If udlink > 0 Then
             destroy_link(udlink)
             udlink = 0
         End If
-        If budlink <> 0 Then
+        If budlink > 0 Then
             destroy_link(budlink)
             budlink = 0
         End If

@@ -116,6 +116,12 @@ Public Class FirmwareUpdateFormTests
         form.cmdLink.PerformClick()
         Assert.StartsWith("Wrong server selected", form.txtError.Text)
         Assert.True(form.txtError.Visible)
+
+        ' With no unit attached, Find Servers clears the address and lists nothing.
+        File.Delete(unitFile)
+        form.cmdFindSrvrs.PerformClick()
+        form.cmdLink.PerformClick()
+        Assert.Equal("No server selected - Select server and Retry", form.txtError.Text)
     End Sub
 
     <Fact>
@@ -129,13 +135,20 @@ Public Class FirmwareUpdateFormTests
     End Sub
 
     <Fact>
-    Public Sub ProgramFlashStopsWhenAnImageIsMissing()
+    Public Sub ProgramFlashStopsWhenAnImageIsMissingOrAWriteFails()
         Directory.SetCurrentDirectory(Path.GetTempPath())
         form.cmdLink.PerformClick()
         AnswerWith(DialogResult.OK)
         form.cmdLdFlash.PerformClick()
         Assert.Equal("Boot Block Program Error 5.  M9000BootRel0.bin missing or not found", form.txtError.Text)
         Assert.EndsWith("Flash update failed, exiting update routine.", form.txtResults.Text)
+
+        ' The link is lost before the revision is written back, as Prgm Flash would call it.
+        disconnectEth488(0)
+        form.UpdateState = 3
+        form.WriteRevision()
+        Assert.Equal("FW_Revision failed read, Error 6", form.txtError.Text)
+        Assert.NotEqual(3, form.UpdateState)
     End Sub
 
     <Fact>

@@ -3,7 +3,7 @@
 ' connection. The unit is read from a text file: line 1 its address, line 2 its identity string
 ' (company, model, serial number, revision, date code, separated by ", "), line 3 its MAC
 ' address. The file is Unit4865B.txt beside this library, or the one that the environment
-' variable VXI11_UNIT_FILE names.
+' variable VXI11_UNIT_FILE names. Without that file no unit is attached, and no server is found.
 Public Module Vxi11Library
 
     Private unitAddress As String
@@ -32,6 +32,7 @@ Public Module Vxi11Library
 
     Public Function findVXIserver(ByVal index As Integer, ByRef name As String) As Integer
         If index >= 1 Then Return -1
+        If Not File.Exists(UnitFile()) Then Return 0
         name = File.ReadAllLines(UnitFile())(0)
         Return 1
     End Function
