@@ -43,8 +43,6 @@ namespace My4865BConfig
                 request.ContentLength = byteArray.Length;
                 // Set the ContentType property of the WebRequest.
                 request.ContentType = "application/x-www-form-urlencoded";
-                // Set the ContentLength property of the WebRequest.
-                request.ContentLength = byteArray.Length;
 
                 // Get the request stream.
                 Stream dataStream = request.GetRequestStream();
