@@ -146,9 +146,7 @@ Friend Class FirmwareUpdateForm
         ' is restored before relinking.
         combSrvrs.Text = "169.254.48.65"
         Dim i As Short
-        Dim temp As Object
-        temp = 2
-        Call Tdelay(temp)
+        Call Tdelay(2)
         For i = 1 To 5
             txtResults.Text = txtResults.Text & NewLine & "Relinking " & Str(i)
             txtResults.Refresh()
@@ -158,8 +156,7 @@ Friend Class FirmwareUpdateForm
             If budlink <> 0 Then
                 Exit For
             End If
-            temp = 0.5
-            Call Tdelay(temp)
+            Call Tdelay(0.5)
         Next
 
         ' The For loop leaves i at 6 only when no attempt set budlink. Exit For keeps i at the
@@ -171,8 +168,7 @@ Friend Class FirmwareUpdateForm
 
         txtResults.Text = txtResults.Text & NewLine & "UUT relinked - Updating revisions and saved values " & Str(i)
         txtResults.Refresh()
-        temp = 1
-        Call Tdelay(temp)
+        Call Tdelay(1)
         Call WriteRevision()
         If UpdateState <> 3 Then
             txtResults.Text = txtResults.Text & NewLine & "Revision update failed, exiting update routine."
@@ -190,8 +186,7 @@ Friend Class FirmwareUpdateForm
         ' MAC address are committed and the unit restarts with its new identity string.
         Progress_frm.ShowDialog()
         combSrvrs.Text = "169.254.48.65"
-        temp = 2
-        Call Tdelay(temp)
+        Call Tdelay(2)
         For i = 1 To 5
             txtResults.Text = txtResults.Text & NewLine & "Relinking " & Str(i)
             txtResults.Refresh()
@@ -199,8 +194,7 @@ Friend Class FirmwareUpdateForm
             If budlink <> 0 Then
                 Exit For
             End If
-            temp = 0.5
-            Call Tdelay(temp)
+            Call Tdelay(0.5)
         Next
         If i > 5 Then
             txtResults.Text = txtResults.Text & NewLine & "Unable to relink with the UUT, exiting update routine." & Str(i) & " trys."
@@ -211,8 +205,7 @@ Friend Class FirmwareUpdateForm
         ' clean.
         txtResults.Text = "UUT relinked - Checking ID String" & Str(i)
         txtResults.Refresh()
-        temp = 1
-        Call Tdelay(temp)
+        Call Tdelay(1)
         UpdateState = 0
         Instring = SPACE80S
         ErrorCode = idnReply(Instring)
@@ -452,14 +445,11 @@ Friend Class FirmwareUpdateForm
         ' Error 6 is the code LdFlash reports as no connection. The commit is tried up to three
         ' times, with a relink before each retry.
         If ErrorCode = 6 Then
-            Dim temp As Object
-            temp = 1
-            Call Tdelay(temp)
+            Call Tdelay(1)
             Call Relink()
             ErrorCode = commit_config()
             If ErrorCode = 6 Then
-                temp = 1
-                Call Tdelay(temp)
+                Call Tdelay(1)
                 Call Relink()
                 ErrorCode = commit_config()
             End If
@@ -680,9 +670,7 @@ Friend Class FirmwareUpdateForm
 		Else
             MsgSentFlg = 1
 		End If
-        Dim templ As Object
-        templ = 0.2
-        Call Tdelay(templ)  'extra delay here for write to flash to settle
+        Call Tdelay(0.2)  'extra delay here for write to flash to settle
 
         'this code loads M4865BRel14.bin using flash_file
         txtResults.Text = "Programming Factory Code Sector with M4865BRel14.bin"
@@ -760,9 +748,7 @@ Friend Class FirmwareUpdateForm
         End If
         txtResults.Text = txtResults.Text & NewLine & "Serial number " & SerNumStr & " sucessfully written to UUT"
         txtResults.Refresh()
-        Dim temp1 As Object
-        temp1 = 1
-        Call Tdelay(temp1)
+        Call Tdelay(1)
 
         ErrorCode = mac_address(1, macaddr)
         If ErrorCode <> 0 Then
@@ -773,8 +759,7 @@ Friend Class FirmwareUpdateForm
         End If
         txtResults.Text = txtResults.Text & NewLine & "Mac Address " & macaddr & " sucessfully written to UUT"
         txtResults.Refresh()
-        temp1 = 1
-        Call Tdelay(temp1)
+        Call Tdelay(1)
 
         'Reads back the ID String
         Instring = SPACE80S
@@ -797,8 +782,7 @@ Friend Class FirmwareUpdateForm
         ConfigChangedFlag = 1
         txtSvrResp.Refresh()
         RevisionChangedFlag = 1
-        temp1 = 2
-        Call Tdelay(temp1)
+        Call Tdelay(2)
         UpdateState = 3
     End Sub
     Sub Relink()
@@ -820,14 +804,11 @@ Friend Class FirmwareUpdateForm
             destroy_link(budlink)
             budlink = 0
         End If
-        Dim Temp As Object
-        Temp = 0.5
         ' The half-second pauses on both sides of disconnectEth488 space out the teardown and the
         ' reconnect.
-        Call Tdelay(Temp)
+        Call Tdelay(0.5)
         Call disconnectEth488(0)
-        Temp = 0.5
-        Call Tdelay(Temp)
+        Call Tdelay(0.5)
         'disconnectEth488 disconnects the obsolete link to the server
 
         'using a VXI-11 server
