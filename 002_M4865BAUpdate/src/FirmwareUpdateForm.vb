@@ -368,7 +368,6 @@ Friend Class FirmwareUpdateForm
 
         Next i
 
-        Quote = Len(CurRev)
         DotPos = InStr(CurRev, ".")
         ' Takes the two digits after the first dot, so "00.14" gives 14. If there is no dot,
         ' DotPos is 0 and the first two characters are read instead.
@@ -393,7 +392,6 @@ Friend Class FirmwareUpdateForm
             Console.Beep()
             Exit Sub
         End If
-        Quote = Len(macaddr)
         ' Any MAC reply that is not exactly 12 characters stops the link, so nothing is ever
         ' flashed for that unit.
         If Len(macaddr) <> 12 Then
@@ -535,8 +533,6 @@ Friend Class FirmwareUpdateForm
 
     Private Sub frm1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
-        Dim Bud, Pad As Short
-
         OldIDN = String.Empty
 
         SerNumStr = String.Empty
@@ -555,15 +551,11 @@ Friend Class FirmwareUpdateForm
         txtRev.Text = rev
         txtError.Text = ""
         txtResults.Text = ""
-        Bud = 0
-        Pad = 0
         UpdateState = 0
 
         'sets txtresults to enable to force initialization
         txtResults.Enabled = True
         txtError.Enabled = False
-        Dim k As Short
-        k = 0
     End Sub
 
     Private Sub Timer2_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer2.Tick
@@ -641,8 +633,6 @@ Friend Class FirmwareUpdateForm
 	Private Sub LdFlash()
 
 		'Loads the boot block and then the code sector into flash
-        Dim Tempstr As String
-        Tempstr = CurDir()
         CtlrFlg = "LAN"
         'Following code loads Boot block
         txtResults.Text = "Programming Boot Sector"
@@ -709,10 +699,6 @@ Friend Class FirmwareUpdateForm
         'reprograms revision number, serial number and MAC address
 
         Dim quote1 As Integer
-        Dim junkstr, Junkstr1, Junkstr2 As String
-        junkstr = ""
-        Junkstr1 = ""
-        Junkstr2 = ""
         txtResults.Text = "Updating revision and restoring saved variables"
         txtResults.Refresh()
         ' UpdateState goes back to 3 only when every write and the read-back succeed.
@@ -787,15 +773,13 @@ Friend Class FirmwareUpdateForm
     End Sub
     Sub Relink()
 
-        Dim bud As Short
-        Dim ipaddr, buf As String
+        Dim ipaddr As String
 
         'destroys existing links, disconnects the server and  then reconnects and relinks
         'using original IP address.
 
         txtError.Visible = False
         txtSvrResp.Text = ""
-        buf = ""
         If udlink > 0 Then
             destroy_link(udlink)
             udlink = 0
@@ -822,7 +806,7 @@ Friend Class FirmwareUpdateForm
             ' update stops.
             If ipaddr <> "169.254.48.65" Then
                 'The interface's IP address has a problem
-                bud = MsgBox("Server IP does not match 169.254.48.65.  Check UUT or setup for multiple devices.  Exiting update", , "Wrong IP address")
+                MsgBox("Server IP does not match 169.254.48.65.  Check UUT or setup for multiple devices.  Exiting update", , "Wrong IP address")
                 Console.Beep()
             Else
                 ipaddr = ipaddr & Chr(0)
