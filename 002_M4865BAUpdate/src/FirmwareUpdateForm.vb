@@ -106,12 +106,12 @@ Friend Class FirmwareUpdateForm
 	Private Sub cmdLdFlash_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLdFlash.Click
 
 
-        Dim answer As Short
+        Dim answer As MsgBoxResult
         Dim juststr As String
 
 
-        answer = MsgBox("This process will replace all 4865B program files.  Any interruption or power failure during the process may damage your unit", 1, "WARNING!")
-        If answer = 2 Then
+        answer = MsgBox("This process will replace all 4865B program files.  Any interruption or power failure during the process may damage your unit", MsgBoxStyle.OkCancel, "WARNING!")
+        If answer = MsgBoxResult.Cancel Then
             Exit Sub
         End If
         txtResults.Text = "Warning - Do not Exit this program until told to do so"
@@ -406,7 +406,7 @@ Friend Class FirmwareUpdateForm
         ' An older date code or a revision below 14 offers the update. An equal date offers a
         ' reload. A newer date needs an explicit Yes. If the answer is No, Prgm Flash stays
         ' disabled because the start of this handler disabled it.
-        If NewDate > CurDate Or RevNum < CDbl("14") Then
+        If NewDate > CurDate Or RevNum < 14 Then
             TestStateFlg = 0
             txtResults.Text = "Current firmware needs updating"
             txtResults.Text = txtResults.Text & NewLine & "Press Prgm Flash Button to update your unit"
@@ -605,16 +605,11 @@ Friend Class FirmwareUpdateForm
         Dim j As Short
         ' Only commands that contain "?" expect a reply. Any nonzero position counts as True.
         If InStr(Outstring, "?") Then
-            Dim TimeULng As Short
-            TimeULng = 10
             Flgdata = 128
             ' The read fills the padded buffer in place, so it is reset to a fresh padded string
             ' before each read.
             Instring = SPACE80S
-            Dim Inlen As Integer
-            Inlen = Len(Instring)
-            ' Str(10) is " 10" with a leading space, which CByte parses as 10.
-            ErrorCode = device_read(udlink, Flgdata, Instring, Inlen, CByte(Str(TimeULng)))
+            ErrorCode = device_read(udlink, Flgdata, Instring, Len(Instring), 10)
             If ErrorCode <> 0 Then
                 txtError.Text = "Device Read Error" & Str(ErrorCode) & " CmdStr$= " & Outstring
                 txtError.Visible = True
