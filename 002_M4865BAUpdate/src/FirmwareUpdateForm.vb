@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Friend Class FirmwareUpdateForm
 	Inherits System.Windows.Forms.Form
 
-	Dim SPACE80S As String
+	Dim BlankReply As String
 
     Public ServerIP As Short
     Dim server As String
@@ -55,7 +55,7 @@ Friend Class FirmwareUpdateForm
 		txtResults.Text = "FindServers: Wait while looking for VXI-11 Interfaces"
 		txtResults.Refresh()
 
-		server = SPACE80S
+		server = BlankReply
 
 		'Searchs for available servers and lists them
         Dim i As Short
@@ -107,7 +107,7 @@ Friend Class FirmwareUpdateForm
 
 
         Dim answer As MsgBoxResult
-        Dim juststr As String
+        Dim MacReply As String
 
 
         answer = MsgBox("This process will replace all 4865B program files.  Any interruption or power failure during the process may damage your unit", MsgBoxStyle.OkCancel, "WARNING!")
@@ -207,7 +207,7 @@ Friend Class FirmwareUpdateForm
         txtResults.Refresh()
         Call Tdelay(1)
         UpdateState = 0
-        Instring = SPACE80S
+        Instring = BlankReply
         ErrorCode = idnReply(Instring)
         If ErrorCode <> 0 Then
             txtError.Text = "Read ID string error" & Str(ErrorCode) & " - Retry or Relink"
@@ -233,15 +233,15 @@ Friend Class FirmwareUpdateForm
                 Exit Sub
             End If
             txtSvrResp.Text = Instring
-            juststr = "             "
+            MacReply = "             "
             ' The buffer is one position longer than the 12-character macaddr to leave room for a
             ' terminating Chr(0); the k > 1 trim removes it and the padding before the comparison.
-            ErrorCode = mac_address(0, juststr)
-            k = InStr(juststr, Chr(0))
+            ErrorCode = mac_address(0, MacReply)
+            k = InStr(MacReply, Chr(0))
             If k > 1 Then
-                juststr = Strings.Left(juststr, k - 1)
+                MacReply = Strings.Left(MacReply, k - 1)
             End If
-            If juststr <> macaddr Then
+            If MacReply <> macaddr Then
                 txtError.Text = "MAC Address not correct"
                 txtError.Visible = True
                 Console.Beep()
@@ -314,7 +314,7 @@ Friend Class FirmwareUpdateForm
 			Exit Sub
         ElseIf ErrorCode = 1 Then
 
-            Instring = SPACE80S
+            Instring = BlankReply
             ErrorCode = idnReply(Instring)
 			If ErrorCode <> 0 Then
 				txtError.Text = "Read ID string error" & Str(ErrorCode) & " - Retry or Relink"
@@ -531,7 +531,7 @@ Friend Class FirmwareUpdateForm
         End If
     End Sub
 
-    Private Sub frm1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub FirmwareUpdateForm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         OldIDN = String.Empty
 
@@ -543,9 +543,9 @@ Friend Class FirmwareUpdateForm
         lblLinkErr.Visible = False
         combSrvrs.Text = "169.254.48.65"
 
-        ' This padded string is the preallocated reply buffer. It is reassigned before each call
-        ' that fills it, so every call starts from blank padding.
-        SPACE80S = Space(100)
+        ' The blank, padded reply buffer. Each buffer is set to it before the call that fills it,
+        ' so every call starts from blank padding.
+        BlankReply = Space(100)
         NewLine = Chr(13) + Chr(10)
         txtModel.Text = "Firmware Update for Contoso Model 4865B"
         txtRev.Text = rev
@@ -608,7 +608,7 @@ Friend Class FirmwareUpdateForm
             Flgdata = 128
             ' The read fills the padded buffer in place, so it is reset to a fresh padded string
             ' before each read.
-            Instring = SPACE80S
+            Instring = BlankReply
             ErrorCode = device_read(udlink, Flgdata, Instring, Len(Instring), 10)
             If ErrorCode <> 0 Then
                 txtError.Text = "Device Read Error" & Str(ErrorCode) & " CmdStr$= " & Outstring
@@ -743,7 +743,7 @@ Friend Class FirmwareUpdateForm
         Call Tdelay(1)
 
         'Reads back the ID String
-        Instring = SPACE80S
+        Instring = BlankReply
         ErrorCode = idnReply(Instring)
         If ErrorCode <> 0 Then
             txtError.Text = "Read ID string error" & Str(ErrorCode)
@@ -837,7 +837,7 @@ Friend Class FirmwareUpdateForm
         combSrvrs.Refresh()
         txtResults.Text = "FindServers: Wait while looking for VXI-11 Interfaces"
         txtResults.Refresh()
-        server = SPACE80S
+        server = BlankReply
         'Searchs for available servers and lists them
 
         s = findVXIserver(0, server)
